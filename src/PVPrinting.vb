@@ -196,10 +196,13 @@ Public Class PVPrinting
 
         Dim exporter As ExportFilter = ExportProvider.PdfExportProvider.NewExporter
 
-        exporter.FileName = "\\fileserver.example\Data\Temp\Arkiv\Test2.pdf"
+        If Not IsNothing(Arkivmapp) Then
+            exporter.FileName = Arkivmapp & Filnamn
 
-        pds.Export(exporter)
+            pds.Export(exporter)
+        End If
         Try
+            pds.Print(po)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButton.OK, MessageBoxImage.Error)
         End Try
