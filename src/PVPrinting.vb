@@ -196,15 +196,16 @@ Public Class PVPrinting
 
         Dim exporter As ExportFilter = ExportProvider.PdfExportProvider.NewExporter
 
-        If Not IsNothing(Arkivmapp) Then
-            exporter.FileName = Arkivmapp & Filnamn
-
-            pds.Export(exporter)
-        End If
         Try
+            If Not IsNothing(Arkivmapp) Then
+                exporter.FileName = Arkivmapp & Filnamn
+
+                pds.Export(exporter)
+            End If
             pds.Print(po)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButton.OK, MessageBoxImage.Error)
+            Return False
         End Try
 
         ' A reported printer fault shows a warning and makes the result False.
