@@ -173,8 +173,6 @@ Public Class PVPrinting
         End If
 
 
-        Dim h As Double = 1000
-        Dim w As Double = 1500
         ' Paper size always comes from the queue default, even after the dialog.
         pt.PageMediaSize = (printerQ.DefaultPrintTicket.PageMediaSize)
         If IsLandscape Then
